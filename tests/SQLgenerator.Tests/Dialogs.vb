@@ -33,6 +33,29 @@ Friend Module Dialogs
         Return Nothing
     End Function
 
+    ''' <summary>Answers the save dialog with fileName.</summary>
+    Friend Sub SaveAs(ByVal fileName As String)
+        Answer(Sub(dialog)
+                   FindControl(Of ComboBox)(dialog, Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = fileName
+                   Click(dialog, "Save")
+               End Sub)
+    End Sub
+
+    ''' <summary>Answers the folder dialog with folder.</summary>
+    Friend Sub ChooseFolder(ByVal folder As String)
+        Answer(Sub(dialog)
+                   Dim tree As TreeView = FindControl(Of TreeView)(dialog, Function(t) True)
+                   Dim browser As Object = tree.GetType().GetField("parentDialog", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(tree)
+                   GetType(FolderBrowserDialog).GetField("selectedPath", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(browser, folder)
+                   Click(dialog, "OK")
+               End Sub)
+    End Sub
+
+    ''' <summary>The text that a message box shows.</summary>
+    Friend Function MessageText(ByVal dialog As Form) As String
+        Return CStr(dialog.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dialog))
+    End Function
+
     ''' <summary>Raises LinkClicked as a click on the link does.</summary>
     Friend Sub ClickLink(ByVal link As LinkLabel)
         GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic) _
