@@ -137,7 +137,7 @@ Public Class SqlWriter
                 End If
             Next
             .AppendLine(vbTab & "FROM " & Table)
-            .AppendLine(vbTab & "WHERE " & _sPrimaryKeyColumn(0) & " = @" & _sPrimaryKeyColumn(0).Replace(" ", ""))
+            .AppendLine(vbTab & "WHERE " & FormatColumnName(_sPrimaryKeyColumn(0)) & " = @" & _sPrimaryKeyColumn(0).Replace(" ", ""))
             .AppendLine("END")
         End With
         Return sSQLcode.ToString
@@ -172,7 +172,7 @@ Public Class SqlWriter
                 End If
             Next
             .AppendLine(vbTab & "FROM " & Table)
-            .AppendLine(vbTab & "WHERE " & column & " = @" & column.Replace(" ", ""))
+            .AppendLine(vbTab & "WHERE " & FormatColumnName(column) & " = @" & column.Replace(" ", ""))
             .AppendLine("END")
         End With
         Return sSQLcode.ToString
@@ -183,81 +183,74 @@ Public Class SqlWriter
         With sSQLcode
             .AppendLine("CREATE PROCEDURE " & My.Settings.spinsert.Replace("§", Table))
             .Append("(")
-            ' With an identity or no key, the parameters are the non-key columns, minus computed
-            ' ones and any column named "timestamp". Otherwise only the key columns become
-            ' parameters. The same condition picks the matching branch in the column list and
-            ' VALUES list below.
-            If HasIdentity Or PrimaryKeyColumn.Length = 0 Then 'Primary Key Column is identity column
-                For u As Integer = 0 To Columns.Length - 1
-                    If FindTimestamp(Columns(u)) = False And Array.IndexOf(AutoCalculatedColumns, Columns(u)) = -1 Then
-                        ' The comma is decided by index 0, not by whether an earlier column was
-                        ' written.
-                        If u = 0 Then
-                            .Append(vbCrLf & vbTab & "@" & Columns(u).Replace(" ", "") & vbTab & ColumnDataTypes(u))
-                        Else
-                            .Append("," & vbCrLf & vbTab & "@" & Columns(u).Replace(" ", "") & vbTab & ColumnDataTypes(u))
-                        End If
-                    End If
-                Next
-                .AppendLine()
-            Else 'Primary Key Column is not identity column
-                For u As Integer = 0 To PrimaryKeyColumn.Length - 1
-                    If u = PrimaryKeyColumn.Length - 1 Then
-                        .AppendLine(vbTab & "@" & PrimaryKeyColumn(u).Replace(" ", "") & vbTab & PrimaryKeyDataType(u))
+            ' The parameters are the non-key columns, minus computed ones and timestamp columns,
+            ' and, when the key is not an identity, the key columns after them. The column list
+            ' and VALUES list below follow the same rule. A comma comes before every entry but the
+            ' one written right after "(".
+            For u As Integer = 0 To Columns.Length - 1
+                If FindTimestamp(ColumnDataTypes(u)) = False And Array.IndexOf(AutoCalculatedColumns, Columns(u)) = -1 Then
+                    If .ToString.EndsWith("(") Then
+                        .Append(vbCrLf & vbTab & "@" & Columns(u).Replace(" ", "") & vbTab & ColumnDataTypes(u))
                     Else
-                        .AppendLine(vbTab & "@" & PrimaryKeyColumn(u).Replace(" ", "") & vbTab & PrimaryKeyDataType(u) & ",")
+                        .Append("," & vbCrLf & vbTab & "@" & Columns(u).Replace(" ", "") & vbTab & ColumnDataTypes(u))
+                    End If
+                End If
+            Next
+            If Not HasIdentity Then 'Primary Key Column is not identity column
+                For u As Integer = 0 To PrimaryKeyColumn.Length - 1
+                    If .ToString.EndsWith("(") Then
+                        .Append(vbCrLf & vbTab & "@" & PrimaryKeyColumn(u).Replace(" ", "") & vbTab & PrimaryKeyDataType(u))
+                    Else
+                        .Append("," & vbCrLf & vbTab & "@" & PrimaryKeyColumn(u).Replace(" ", "") & vbTab & PrimaryKeyDataType(u))
                     End If
                 Next
             End If
+            .AppendLine()
             .AppendLine(")")
             .AppendLine("AS")
             .AppendLine("BEGIN")
             .AppendLine(vbTab & "INSERT INTO " & Table)
             .Append(vbTab & vbTab & "(")
-            If HasIdentity Or PrimaryKeyColumn.Length = 0 Then 'Primary Key Column is identity column
-                For u As Integer = 0 To Columns.Length - 1
-                    If FindTimestamp(Columns(u)) = False And Array.IndexOf(AutoCalculatedColumns, Columns(u)) = -1 Then
-                        If u = 0 Then
-                            .Append(FormatColumnName(Columns(u)))
-                        Else
-                            .Append(", " & FormatColumnName(Columns(u)))
-                        End If
+            For u As Integer = 0 To Columns.Length - 1
+                If FindTimestamp(ColumnDataTypes(u)) = False And Array.IndexOf(AutoCalculatedColumns, Columns(u)) = -1 Then
+                    If .ToString.EndsWith("(") Then
+                        .Append(FormatColumnName(Columns(u)))
+                    Else
+                        .Append(", " & FormatColumnName(Columns(u)))
                     End If
-                Next
-                .AppendLine(")")
-            Else 'Primary Key Column is not identity column
+                End If
+            Next
+            If Not HasIdentity Then 'Primary Key Column is not identity column
                 For u As Integer = 0 To PrimaryKeyColumn.Length - 1
-                    If u = 0 Then
+                    If .ToString.EndsWith("(") Then
                         .Append(FormatColumnName(PrimaryKeyColumn(u)))
                     Else
                         .Append(", " & FormatColumnName(PrimaryKeyColumn(u)))
                     End If
                 Next
-                .AppendLine(")")
             End If
+            .AppendLine(")")
             .AppendLine(vbTab & "VALUES")
             .Append(vbTab & vbTab & "(")
-            If HasIdentity Or PrimaryKeyColumn.Length = 0 Then 'Primary Key Column is identity column
-                For u As Integer = 0 To Columns.Length - 1
-                    If FindTimestamp(Columns(u)) = False And Array.IndexOf(AutoCalculatedColumns, Columns(u)) = -1 Then
-                        If u = 0 Then
-                            .Append("@" & Columns(u).Replace(" ", ""))
-                        Else
-                            .Append(", @" & Columns(u).Replace(" ", ""))
-                        End If
+            For u As Integer = 0 To Columns.Length - 1
+                If FindTimestamp(ColumnDataTypes(u)) = False And Array.IndexOf(AutoCalculatedColumns, Columns(u)) = -1 Then
+                    If .ToString.EndsWith("(") Then
+                        .Append("@" & Columns(u).Replace(" ", ""))
+                    Else
+                        .Append(", @" & Columns(u).Replace(" ", ""))
                     End If
-                Next
-                .AppendLine(")")
-            Else 'Primary Key Column is not identity column
+                End If
+            Next
+            If Not HasIdentity Then 'Primary Key Column is not identity column
                 For u As Integer = 0 To PrimaryKeyColumn.Length - 1
-                    If u = 0 Then
+                    If .ToString.EndsWith("(") Then
                         .Append("@" & PrimaryKeyColumn(u).Replace(" ", ""))
                     Else
                         .Append(", @" & PrimaryKeyColumn(u).Replace(" ", ""))
                     End If
                 Next
-                .AppendLine(")")
             End If
+            .AppendLine(")")
             .AppendLine()
             ' SCOPE_IDENTITY() is the last identity value inserted in this scope. RETURN hands it
             ' back as the procedure's integer return code.
@@ -298,27 +291,28 @@ Public Class SqlWriter
                 .Append(vbTab & "IF NOT EXISTS (SELECT * FROM " & Table & " WHERE ")
                 For i As Integer = 0 To PrimaryKeyColumn.Length - 1
                     If i = PrimaryKeyColumn.Length - 1 Then
-                        .Append(PrimaryKeyColumn(i) & " = @" & PrimaryKeyColumn(i).Replace(" ", ""))
+                        .Append(FormatColumnName(PrimaryKeyColumn(i)) & " = @" & PrimaryKeyColumn(i).Replace(" ", ""))
                     Else
-                        .Append(PrimaryKeyColumn(i) & " = @" & PrimaryKeyColumn(i).Replace(" ", "") & " AND ")
+                        .Append(FormatColumnName(PrimaryKeyColumn(i)) & " = @" & PrimaryKeyColumn(i).Replace(" ", "") & " AND ")
                     End If
                 Next
                 .Append(" AND ")
                 ' The first timestamp data type gives the index, and Columns(l) is the name at
                 ' that index, so the two arrays must stay aligned.
                 Dim l As Integer = Array.FindIndex(ColumnDataTypes, AddressOf FindTimestamp)
-                .Append(Columns(l) & " = @" & Columns(l).Replace(" ", ""))
+                .Append(FormatColumnName(Columns(l)) & " = @" & Columns(l).Replace(" ", ""))
                 .AppendLine(")")
                 .AppendLine(vbTab & vbTab & "RETURN -1")
                 .AppendLine()
             End If
             .AppendLine(vbTab & "UPDATE " & Table)
             .Append(vbTab & "SET ")
-            ' Key columns never reach the SET list because they are not in Columns. Columns named
-            ' "timestamp" and computed ones are skipped.
+            ' Key columns never reach the SET list because they are not in Columns. Timestamp
+            ' columns and computed ones are skipped, and a comma comes before every entry but the
+            ' first.
             For i As Integer = 0 To Columns.Length - 1
-                If FindTimestamp(Columns(i)) = False And Array.IndexOf(AutoCalculatedColumns, Columns(i)) = -1 Then
-                    If i = 0 Then
+                If FindTimestamp(ColumnDataTypes(i)) = False And Array.IndexOf(AutoCalculatedColumns, Columns(i)) = -1 Then
+                    If .ToString.EndsWith("SET ") Then
                         .Append(FormatColumnName(Columns(i)) & " = @" & Columns(i).Replace(" ", ""))
                     Else
                         .Append(", " & FormatColumnName(Columns(i)) & " = @" & Columns(i).Replace(" ", ""))
@@ -330,9 +324,9 @@ Public Class SqlWriter
             ' A composite key is ANDed, e.g. keys {A, B} give "WHERE A = @A AND B = @B".
             For i As Integer = 0 To PrimaryKeyColumn.Length - 1
                 If i = PrimaryKeyColumn.Length - 1 Then
-                    .AppendLine(PrimaryKeyColumn(i) & " = @" & PrimaryKeyColumn(i).Replace(" ", ""))
+                    .AppendLine(FormatColumnName(PrimaryKeyColumn(i)) & " = @" & PrimaryKeyColumn(i).Replace(" ", ""))
                 Else
-                    .Append(PrimaryKeyColumn(i) & " = @" & PrimaryKeyColumn(i).Replace(" ", "") & " AND ")
+                    .Append(FormatColumnName(PrimaryKeyColumn(i)) & " = @" & PrimaryKeyColumn(i).Replace(" ", "") & " AND ")
                 End If
             Next
             .AppendLine("END")
@@ -360,9 +354,9 @@ Public Class SqlWriter
             .Append(vbTab & "WHERE ")
             For i As Integer = 0 To PrimaryKeyColumn.Length - 1
                 If i = PrimaryKeyColumn.Length - 1 Then
-                    .AppendLine(PrimaryKeyColumn(i) & " = @" & PrimaryKeyColumn(i).Replace(" ", ""))
+                    .AppendLine(FormatColumnName(PrimaryKeyColumn(i)) & " = @" & PrimaryKeyColumn(i).Replace(" ", ""))
                 Else
-                    .Append(PrimaryKeyColumn(i) & " = @" & PrimaryKeyColumn(i).Replace(" ", "") & " AND ")
+                    .Append(FormatColumnName(PrimaryKeyColumn(i)) & " = @" & PrimaryKeyColumn(i).Replace(" ", "") & " AND ")
                 End If
             Next
             .AppendLine("END")

@@ -4,7 +4,8 @@ Public Class VBWriter
 
     ''' <summary>
     ''' Columns and ColumnDataTypes are parallel arrays: item i of one describes item i of the
-    ''' other. Table and every column name must be non-empty, or Substring(0, 1) throws.
+    ''' other. Table and every column name must be non-empty, or Substring(0, 1) throws. Spaces are
+    ''' stripped from the names, so "Zip Code" gives the property ZipCode.
     ''' </summary>
     Public Shared Function WriteVB(ByVal Table As String, ByVal Columns As String(), ByVal ColumnDataTypes As String()) As String
         Dim sbCode As New System.Text.StringBuilder
@@ -16,7 +17,7 @@ Public Class VBWriter
             .AppendLine(Tab(1) & "Public Class " & Table.Substring(0, 1).ToUpper & Table.Substring(1))
 
             For i = 0 To Columns.Length - 1
-                sbCode.AppendLine(Tab(2) & "Private _" & GetVBDataType(ColumnDataTypes(i)).Substring(0, 1).ToLower & Columns(i).Substring(0, 1).ToUpper & Columns(i).Substring(1) & " As " & GetVBDataType(ColumnDataTypes(i)))
+                sbCode.AppendLine(Tab(2) & "Private _" & GetVBDataType(ColumnDataTypes(i)).Substring(0, 1).ToLower & Columns(i).Substring(0, 1).ToUpper & Columns(i).Substring(1).Replace(" ", "") & " As " & GetVBDataType(ColumnDataTypes(i)))
             Next
             .AppendLine()
 
@@ -26,12 +27,12 @@ Public Class VBWriter
 
             For i = 0 To Columns.Length - 1
                 datatype = GetVBDataType(ColumnDataTypes(i))
-                .AppendLine(Tab(2) & "Public Property " & Columns(i).Substring(0, 1).ToUpper & Columns(i).Substring(1) & "() As " & datatype)
+                .AppendLine(Tab(2) & "Public Property " & Columns(i).Substring(0, 1).ToUpper & Columns(i).Substring(1).Replace(" ", "") & "() As " & datatype)
                 .AppendLine(Tab(3) & "Get")
-                .AppendLine(Tab(4) & "Return _" & datatype.Substring(0, 1).ToLower & Columns(i).Substring(0, 1).ToUpper & Columns(i).Substring(1))
+                .AppendLine(Tab(4) & "Return _" & datatype.Substring(0, 1).ToLower & Columns(i).Substring(0, 1).ToUpper & Columns(i).Substring(1).Replace(" ", ""))
                 .AppendLine(Tab(3) & "End Get")
                 .AppendLine(Tab(3) & "Set(ByVal Value As " & datatype & ")")
-                .AppendLine(Tab(4) & "_" & datatype.Substring(0, 1).ToLower & Columns(i).Substring(0, 1).ToUpper & Columns(i).Substring(1) & " = Value")
+                .AppendLine(Tab(4) & "_" & datatype.Substring(0, 1).ToLower & Columns(i).Substring(0, 1).ToUpper & Columns(i).Substring(1).Replace(" ", "") & " = Value")
                 .AppendLine(Tab(3) & "End Set")
                 .AppendLine(Tab(2) & "End Property")
                 .AppendLine()
@@ -92,7 +93,7 @@ Public Class VBWriter
             .AppendLine()
             .AppendLine(Tab(4) & "With " & Table.ToLower.Substring(0, 1))
             For i = 0 To Columns.Length - 1
-                .AppendLine(Tab(5) & "." & Capitalletter(Columns(i)) & " = " & GetConvertDataType(ColumnDataTypes(i)) & "(reader.Item(""" & Columns(i) & """))")
+                .AppendLine(Tab(5) & "." & Capitalletter(Columns(i).Replace(" ", "")) & " = " & GetConvertDataType(ColumnDataTypes(i)) & "(If(IsDBNull(reader.Item(""" & Columns(i) & """)), Nothing, reader.Item(""" & Columns(i) & """)))")
             Next
             .AppendLine(Tab(4) & "End With")
             .AppendLine()
@@ -107,14 +108,14 @@ Public Class VBWriter
             If primaryKeyColumn.Length > 0 Then
                 ' Only the first key column becomes the lookup parameter, even when the key has
                 ' several columns.
-                .AppendLine(Tab(2) & "Public Shared Function Select" & Capitalletter(Table) & "ById(ByVal " & primaryKeyColumn(0) & " As " & GetVBDataType(primaryKeyDataType(0)) & ") As Data." & Capitalletter(Table) & "")
+                .AppendLine(Tab(2) & "Public Shared Function Select" & Capitalletter(Table) & "ById(ByVal " & primaryKeyColumn(0).Replace(" ", "") & " As " & GetVBDataType(primaryKeyDataType(0)) & ") As Data." & Capitalletter(Table) & "")
                 .AppendLine(Tab(3) & "Dim " & Table.ToLower.Substring(0, 1) & " As New Data." & Capitalletter(Table) & "")
                 .AppendLine(Tab(3) & "Dim command As New SqlCommand(""" & My.Settings.spselectbyid.Replace("§", Table) & """, New SqlConnection(connectionstring))")
                 .AppendLine()
                 .AppendLine(Tab(3) & "Command.CommandType = CommandType.StoredProcedure")
-                ' Parameter names are "@" plus the column name, so they must match the stored
-                ' procedure's parameter names.
-                .AppendLine(Tab(3) & "Command.Parameters.AddWithValue(""@" & primaryKeyColumn(0) & """, " & primaryKeyColumn(0) & ")")
+                ' Parameter names are "@" plus the column name without its spaces, so they must
+                ' match the stored procedure's parameter names.
+                .AppendLine(Tab(3) & "Command.Parameters.AddWithValue(""@" & primaryKeyColumn(0).Replace(" ", "") & """, " & primaryKeyColumn(0).Replace(" ", "") & ")")
                 .AppendLine(Tab(3) & "Command.Connection.Open()")
                 .AppendLine(Tab(3) & "Dim reader As SqlDataReader = Command.ExecuteReader(CommandBehavior.CloseConnection)")
                 .AppendLine()
@@ -123,7 +124,7 @@ Public Class VBWriter
                 .AppendLine(Tab(3) & "While reader.Read")
                 .AppendLine(Tab(4) & "With " & Table.ToLower.Substring(0, 1))
                 For i = 0 To Columns.Length - 1
-                    .AppendLine(Tab(5) & "." & Capitalletter(Columns(i)) & " = " & GetConvertDataType(ColumnDataTypes(i)) & "(reader.Item(""" & Columns(i) & """))")
+                    .AppendLine(Tab(5) & "." & Capitalletter(Columns(i).Replace(" ", "")) & " = " & GetConvertDataType(ColumnDataTypes(i)) & "(If(IsDBNull(reader.Item(""" & Columns(i) & """)), Nothing, reader.Item(""" & Columns(i) & """)))")
                 Next
                 .AppendLine(Tab(4) & "End With")
                 .AppendLine(Tab(3) & "End While")
@@ -142,11 +143,11 @@ Public Class VBWriter
             .AppendLine(Tab(3) & "Command.CommandType = CommandType.StoredProcedure")
             .AppendLine(Tab(3) & "With Command.Parameters")
             For j = 0 To Columns.Length - 1
-                ' Timestamp columns and the auto-calculated columns are left out because the
-                ' server fills them. The match uses Array.IndexOf, so names must be equal exactly,
-                ' including case.
-                If ColumnDataTypes(j) <> "timestamp" And Array.IndexOf(AutoCalculatedColumns, Columns(j)) = -1 Then
-                    .AppendLine(Tab(4) & ".AddWithValue(""@" & Columns(j) & """, " & Capitalletter(Table) & "." & Columns(j) & ")")
+                ' Timestamp columns, the key (identity) columns and the auto-calculated columns are
+                ' left out because the server fills them. The match uses Array.IndexOf, so names
+                ' must be equal exactly, including case.
+                If ColumnDataTypes(j) <> "timestamp" And Array.IndexOf(AutoCalculatedColumns, Columns(j)) = -1 And Array.IndexOf(primaryKeyColumn, Columns(j)) = -1 Then
+                    .AppendLine(Tab(4) & ".AddWithValue(""@" & Columns(j).Replace(" ", "") & """, " & Capitalletter(Table) & "." & Columns(j).Replace(" ", "") & ")")
                 End If
             Next
             .AppendLine(Tab(4) & ".Add(""@RETURN_VALUE"", SqlDbType.Int).Direction = ParameterDirection.ReturnValue")
@@ -174,7 +175,7 @@ Public Class VBWriter
                     ' Unlike insert, timestamp columns are not skipped here, so the update
                     ' procedure must accept them. Only the auto-calculated columns are left out.
                     If Array.IndexOf(AutoCalculatedColumns, Columns(k)) = -1 Then
-                        .AppendLine(Tab(4) & ".AddWithValue(""@" & Columns(k) & """, " & Capitalletter(Table) & "." & Columns(k) & ")")
+                        .AppendLine(Tab(4) & ".AddWithValue(""@" & Columns(k).Replace(" ", "") & """, " & Capitalletter(Table) & "." & Columns(k).Replace(" ", "") & ")")
                     End If
                 Next
                 .AppendLine(Tab(4) & ".Add(""@RETURN_VALUE"", SqlDbType.Int).Direction = ParameterDirection.ReturnValue")
@@ -190,7 +191,7 @@ Public Class VBWriter
 
                 .Append(Tab(2) & "Public Shared Sub Delete" & Capitalletter(Table) & "(")
                 For l = 0 To primaryKeyColumn.Length - 1
-                    .Append("ByVal " & primaryKeyColumn(l) & " As " & GetVBDataType(primaryKeyDataType(l)))
+                    .Append("ByVal " & primaryKeyColumn(l).Replace(" ", "") & " As " & GetVBDataType(primaryKeyDataType(l)))
                     ' The comma goes between parameters only, so the last one gets no trailing
                     ' comma.
                     If l < primaryKeyColumn.Length - 1 Then
@@ -203,7 +204,7 @@ Public Class VBWriter
                 .AppendLine(Tab(3) & "With command")
                 .AppendLine(Tab(4) & ".CommandType = CommandType.StoredProcedure")
                 For m = 0 To primaryKeyColumn.Length - 1
-                    .AppendLine(Tab(4) & ".Parameters.AddWithValue(""@" & primaryKeyColumn(m) & """, " & primaryKeyColumn(m) & ")")
+                    .AppendLine(Tab(4) & ".Parameters.AddWithValue(""@" & primaryKeyColumn(m).Replace(" ", "") & """, " & primaryKeyColumn(m).Replace(" ", "") & ")")
                 Next
                 .AppendLine(Tab(4) & ".Connection.Open()")
                 .AppendLine(Tab(4) & ".ExecuteNonQuery()")

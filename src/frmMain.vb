@@ -132,8 +132,8 @@ Public Class frmMain
 
                 Else
 
-                    btnSelectAllTables.Enabled = True
-                    btnDeselectAllTables.Enabled = True
+                    btnSelectAllTables.Enabled = False
+                    btnDeselectAllTables.Enabled = False
 
                 End If
 
@@ -180,6 +180,8 @@ Public Class frmMain
 
         Next
 
+        Call ValidateButtonStates()
+
     End Sub
 
     Private Sub btnSelectAllTables_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectAllTables.Click
@@ -190,9 +192,14 @@ Public Class frmMain
 
         Next
 
+        Call ValidateButtonStates()
+
     End Sub
 
     Private Sub clbTables_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles clbTables.SelectedIndexChanged
+
+        ' Clearing the list while a table is selected raises this event with no selected item.
+        If clbTables.SelectedItem Is Nothing Then Exit Sub
 
         Dim sDatabase As String = cbDatabases.Text
         ' The columns are fetched again for every selection change, with one type query per
@@ -327,9 +334,10 @@ Public Class frmMain
                     ElseIf tcCodes.SelectedTab Is tpCustomSql And Not cboColumns.SelectedIndex = -1 Then
 
                         Dim datatype As ColumnDataType = CType(cboColumns.SelectedItem, ColumnDataType)
-                        ' The procedure name is built from the table and column. Table Orders with
-                        ' column CustomerId gives "SelectOrdersByCustomerId".
-                        txtCustomSql.Text = sqlWriter.SelectByColumnStatement("Select" & sSelectedTable & "By" & datatype.Column, datatype.Column, datatype.DataType)
+                        ' The procedure name is built from the table and column, with the column's
+                        ' spaces stripped. Table Orders with column Customer Id gives
+                        ' "SelectOrdersByCustomerId".
+                        txtCustomSql.Text = sqlWriter.SelectByColumnStatement("Select" & sSelectedTable & "By" & datatype.Column.Replace(" ", ""), datatype.Column, datatype.DataType)
 
                     End If
 
@@ -1080,7 +1088,7 @@ Public Class frmMain
 
             Else
 
-                btnSaveToDatabase.Enabled = True
+                btnSaveToDatabase.Enabled = rbSQL.Checked
                 btnSaveToFile.Enabled = True
 
             End If

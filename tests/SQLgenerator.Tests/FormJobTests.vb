@@ -109,6 +109,7 @@ Public Class FormJobTests
 
     <Fact>
     Public Sub SelectingATableShowsItsCheckedProcedures()
+        server.Query("Shop", "CREATE TABLE Orders ([Order Id] int IDENTITY PRIMARY KEY, Total AS CAST(1 AS money), Placed datetime, RowVer timestamp)")
         Connect("Customers")
         Dim sql As String = form.txtSQL.Text
         For Each name As String In {"SelectAll", "SelectById", "Insert", "Update", "Delete"}
@@ -127,6 +128,16 @@ Public Class FormJobTests
         Assert.DoesNotContain("sp_Countries_SelectById", form.txtSQL.Text)
         Assert.DoesNotContain("sp_Countries_Update", form.txtSQL.Text)
         Assert.DoesNotContain("sp_Countries_Delete", form.txtSQL.Text)
+
+        form.cbInsert.Checked = True
+        form.clbTables.SelectedItem = "Orders"
+        sql = form.txtSQL.Text
+        Assert.Contains("(" & vbCrLf & vbTab & "@Placed" & vbTab & "datetime" & Environment.NewLine & ")", sql)
+        Assert.Contains(vbTab & vbTab & "(Placed)" & Environment.NewLine & vbTab & "VALUES" & Environment.NewLine & vbTab & vbTab & "(@Placed)", sql)
+        Assert.Contains("SET Placed = @Placed" & Environment.NewLine & vbTab & "WHERE [Order Id] = @OrderId", sql)
+        Assert.Contains("WHERE [Order Id] = @OrderId AND RowVer = @RowVer)", sql)
+        Assert.Contains("FROM Orders" & Environment.NewLine & vbTab & "WHERE [Order Id] = @OrderId", sql)
+        Assert.Contains("DELETE FROM Orders" & Environment.NewLine & vbTab & "WHERE [Order Id] = @OrderId", sql)
     End Sub
 
     <Fact>
@@ -136,6 +147,9 @@ Public Class FormJobTests
         form.cboColumns.SelectedIndex = form.cboColumns.FindStringExact("Name")
         Assert.StartsWith("CREATE PROCEDURE SelectCustomersByName" & Environment.NewLine & "(" & Environment.NewLine & vbTab & "@Name nvarchar(50)", form.txtCustomSql.Text)
         Assert.Contains("WHERE Name = @Name", form.txtCustomSql.Text)
+        form.cboColumns.SelectedIndex = form.cboColumns.FindStringExact("Zip Code")
+        Assert.StartsWith("CREATE PROCEDURE SelectCustomersByZipCode" & Environment.NewLine, form.txtCustomSql.Text)
+        Assert.Contains("WHERE [Zip Code] = @ZipCode", form.txtCustomSql.Text)
     End Sub
 
     <Fact>

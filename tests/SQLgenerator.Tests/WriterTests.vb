@@ -2,7 +2,8 @@ Imports SQLgenerator
 
 ''' <summary>
 ''' The rules of SqlWriter and VBWriter that the jobs rest on: identity key, computed and timestamp
-''' columns, nvarchar(MAX), a column name with a space, and a table without a key.
+''' columns, nvarchar(MAX), a column name with a space, a table without a key and one whose key is
+''' not an identity.
 ''' </summary>
 Public Class WriterTests
 
@@ -55,7 +56,7 @@ Public Class WriterTests
     End Sub
 
     <Fact>
-    Public Sub SqlWriterWithoutKeyInsertsEveryColumnAndNamesFollowTheSettings()
+    Public Sub SqlWriterWithoutIdentityInsertsEveryColumnAndNamesFollowTheSettings()
         Dim settings = SQLgenerator.My.MySettings.Default
         settings.spinsert = "ins_§_§"
         Dim writer As New SqlWriter With {.Table = "Countries", .HasIdentity = False,
@@ -67,6 +68,15 @@ Public Class WriterTests
             Assert.StartsWith("CREATE PROCEDURE ins_Countries_Countries", insert)
             Assert.Contains("@Code" & vbTab & "nchar(2)," & vbCrLf & vbTab & "@Name" & vbTab & "nvarchar(50)", insert)
             Assert.Contains("(Code, Name)", insert)
+
+            writer.PrimaryKeyColumn = {"Code"}
+            writer.PrimaryKeyDataType = {"nchar(2)"}
+            writer.Columns = {"Name"}
+            writer.ColumnDataTypes = {"nvarchar(50)"}
+            insert = writer.InsertStatement
+            Assert.Contains("@Name" & vbTab & "nvarchar(50)," & vbCrLf & vbTab & "@Code" & vbTab & "nchar(2)", insert)
+            Assert.Contains("(Name, Code)", insert)
+            Assert.Contains("(@Name, @Code)", insert)
         Finally
             settings.spinsert = "sp_§_Insert"
         End Try
@@ -74,8 +84,8 @@ Public Class WriterTests
 
     <Fact>
     Public Sub VBWriterBusinessObjectTypesEachColumn()
-        Dim code As String = VBWriter.WriteVB("customers", {"CustomerId", "name", "Born", "Active", "Balance", "timestamp"},
-                                              {"int", "nvarchar", "datetime", "bit", "money", "timestamp"})
+        Dim code As String = VBWriter.WriteVB("customers", {"CustomerId", "name", "Born", "Active", "Balance", "timestamp", "Zip Code"},
+                                              {"int", "nvarchar", "datetime", "bit", "money", "timestamp", "nvarchar"})
         Assert.Contains("Public Class Customers", code)
         Assert.Contains("Private _iCustomerId As Integer", code)
         Assert.Contains("Private _sName As String", code)
@@ -85,22 +95,26 @@ Public Class WriterTests
         Assert.Contains("Private _oTimestamp As Object", code)
         Assert.Contains("Public Property Name() As String", code)
         Assert.Contains("Return _sName", code)
+        Assert.Contains("Public Property ZipCode() As String", code)
+        Assert.Contains("_sZipCode = Value", code)
     End Sub
 
     <Fact>
     Public Sub VBWriterDataLayerSkipsServerFilledColumns()
         Dim code As String = VBWriter.WriteDataLayer("Shop", "Customers", {"CustomerId"}, {"int"},
-            {"CustomerId", "Name", "FullName", "timestamp"}, {"int", "nvarchar", "nvarchar", "timestamp"}, {"FullName"})
+            {"CustomerId", "Name", "FullName", "timestamp", "Zip Code"}, {"int", "nvarchar", "nvarchar", "timestamp", "nvarchar"}, {"FullName"})
         Assert.Contains("Return My.Settings.Shop", code)
         Assert.Contains("New SqlCommand(""sp_Customers_SelectAll""", code)
-        Assert.Contains(".Name = CStr(reader.Item(""Name""))", code)
-        Assert.Contains(".Timestamp = CObj(reader.Item(""timestamp""))", code)
+        Assert.Contains(".Name = CStr(If(IsDBNull(reader.Item(""Name"")), Nothing, reader.Item(""Name"")))", code)
+        Assert.Contains(".Timestamp = CObj(If(IsDBNull(reader.Item(""timestamp"")), Nothing, reader.Item(""timestamp"")))", code)
         Assert.Contains("Public Shared Function SelectCustomersById(ByVal CustomerId As Integer) As Data.Customers", code)
 
         Dim insert As String = code.Substring(code.IndexOf("Function InsertCustomers"), code.IndexOf("Function UpdateCustomers") - code.IndexOf("Function InsertCustomers"))
         Assert.Contains(".AddWithValue(""@Name"", Customers.Name)", insert)
+        Assert.Contains(".AddWithValue(""@ZipCode"", Customers.ZipCode)", insert)
         Assert.DoesNotContain("@FullName", insert)
         Assert.DoesNotContain("@timestamp", insert)
+        Assert.DoesNotContain("@CustomerId", insert)
         Dim update As String = code.Substring(code.IndexOf("Function UpdateCustomers"))
         Assert.Contains(".AddWithValue(""@timestamp"", Customers.timestamp)", update)
         Assert.DoesNotContain("@FullName", update)
