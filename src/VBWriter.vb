@@ -55,7 +55,7 @@ Public Class VBWriter
     Public Shared Function WriteDataLayer(ByVal Database As String, ByVal Table As String, ByVal primaryKeyColumn As String(), ByVal primaryKeyDataType As String(), ByVal Columns As String(), ByVal ColumnDataTypes As String(), ByVal AutoCalculatedColumns As String()) As String
 
         Dim sbCode As New System.Text.StringBuilder
-        Dim i As Integer, j As Integer, k As Integer, l As Integer, m As Integer, n As Integer
+        Dim i As Integer, j As Integer, k As Integer, l As Integer, m As Integer
 
         With sbCode
             .AppendLine("Imports System.Data.SqlClient")
