@@ -89,7 +89,7 @@ Public Class VBWriter
             .AppendLine(Tab(3) & "Dim reader As SqlDataReader = Command.ExecuteReader(CommandBehavior.CloseConnection)")
             .AppendLine()
             .AppendLine(Tab(3) & "While reader.Read")
-            .AppendLine(Tab(4) & "Dim " & Table.ToLower.Substring(0, 1) & " As New Data." & Capitalletter(Table) & "")
+            .AppendLine(Tab(4) & "Dim " & Table.ToLower.Substring(0, 1) & " As New Data." & Capitalletter(Table))
             .AppendLine()
             .AppendLine(Tab(4) & "With " & Table.ToLower.Substring(0, 1))
             For i = 0 To Columns.Length - 1
@@ -101,15 +101,15 @@ Public Class VBWriter
             .AppendLine(Tab(3) & "End While")
             .AppendLine(Tab(3) & "reader.Close()")
             .AppendLine()
-            .AppendLine(Tab(3) & "Return l" & Capitalletter(Table) & "")
+            .AppendLine(Tab(3) & "Return l" & Capitalletter(Table))
             .AppendLine(Tab(2) & "End Function")
             .AppendLine()
 
             If primaryKeyColumn.Length > 0 Then
                 ' Only the first key column becomes the lookup parameter, even when the key has
                 ' several columns.
-                .AppendLine(Tab(2) & "Public Shared Function Select" & Capitalletter(Table) & "ById(ByVal " & primaryKeyColumn(0).Replace(" ", "") & " As " & GetVBDataType(primaryKeyDataType(0)) & ") As Data." & Capitalletter(Table) & "")
-                .AppendLine(Tab(3) & "Dim " & Table.ToLower.Substring(0, 1) & " As New Data." & Capitalletter(Table) & "")
+                .AppendLine(Tab(2) & "Public Shared Function Select" & Capitalletter(Table) & "ById(ByVal " & primaryKeyColumn(0).Replace(" ", "") & " As " & GetVBDataType(primaryKeyDataType(0)) & ") As Data." & Capitalletter(Table))
+                .AppendLine(Tab(3) & "Dim " & Table.ToLower.Substring(0, 1) & " As New Data." & Capitalletter(Table))
                 .AppendLine(Tab(3) & "Dim command As New SqlCommand(""" & My.Settings.spselectbyid.Replace("§", Table) & """, New SqlConnection(connectionstring))")
                 .AppendLine()
                 .AppendLine(Tab(3) & "Command.CommandType = CommandType.StoredProcedure")
@@ -136,7 +136,7 @@ Public Class VBWriter
             End If
 
             .AppendLine(Tab(2) & "Public Shared Function Insert" & Capitalletter(Table) & "(ByVal " & Capitalletter(Table) & " As Data." & Capitalletter(Table) & ") As Integer")
-            .AppendLine(Tab(3) & "Dim c As New Data." & Capitalletter(Table) & "")
+            .AppendLine(Tab(3) & "Dim c As New Data." & Capitalletter(Table))
             .AppendLine(Tab(3) & "Dim iResult As Integer")
             .AppendLine(Tab(3) & "Dim command As New SqlCommand(""" & My.Settings.spinsert.Replace("§", Table) & """, New SqlConnection(connectionstring))")
             .AppendLine()
@@ -165,7 +165,7 @@ Public Class VBWriter
             If primaryKeyColumn.Length > 0 Then
                 .AppendLine()
                 .AppendLine(Tab(2) & "Public Shared Function Update" & Capitalletter(Table) & "(ByVal " & Table & " As Data." & Capitalletter(Table) & ") As Integer")
-                .AppendLine(Tab(3) & "Dim c As New " & Capitalletter(Table) & "")
+                .AppendLine(Tab(3) & "Dim c As New " & Capitalletter(Table))
                 .AppendLine(Tab(3) & "Dim iResult As Integer")
                 .AppendLine(Tab(3) & "Dim command As New SqlCommand(""" & My.Settings.spupdate.Replace("§", Table) & """, New SqlConnection(connectionstring))")
                 .AppendLine()
