@@ -206,23 +206,23 @@ Public Class frmMain
         ' column.
         Dim sTable As String = clbTables.SelectedItem.ToString
         Dim sColumns() As String = GetColumns(sDatabase, sTable)
-        Dim liColumns As New List(Of String)
+        Dim liDatatypes As New List(Of String)
         Dim datatype As ColumnDataType
 
 
         For Each sColumn As String In sColumns
 
-            liColumns.Add(GetDataType(sDatabase, sTable, sColumn))
+            liDatatypes.Add(GetDataType(sDatabase, sTable, sColumn))
 
         Next
 
         cboColumns.Items.Clear()
 
-        ' Column names and types are paired by index. This relies on liColumns having been filled
+        ' Column names and types are paired by index. This relies on liDatatypes having been filled
         ' in the same order as sColumns.
         For iIndex As Integer = 0 To sColumns.Length - 1
 
-            datatype = New ColumnDataType(sColumns(iIndex), liColumns.Item(iIndex))
+            datatype = New ColumnDataType(sColumns(iIndex), liDatatypes.Item(iIndex))
             cboColumns.Items.Add(datatype)
 
         Next
@@ -701,7 +701,7 @@ Public Class frmMain
 
                     Dim swWriter As New StreamWriter(.FileName)
                     Dim sSelectedDatabase As String = cbDatabases.Text
-                    Dim sTable() As String
+                    Dim sColumns() As String
                     Dim sColumn As String
                     Dim liColumnDataTypes As List(Of String)
                     Dim sPrimarykey() As String
@@ -709,12 +709,12 @@ Public Class frmMain
 
                     For Each sSelectedTable As String In clbTables.CheckedItems
 
-                        sTable = GetColumns(sSelectedDatabase, sSelectedTable)
+                        sColumns = GetColumns(sSelectedDatabase, sSelectedTable)
 
                         ' Datatype for each column
                         liColumnDataTypes = New List(Of String)
 
-                        For Each sColumn In sTable
+                        For Each sColumn In sColumns
 
                             liColumnDataTypes.Add(GetDataType(sSelectedDatabase, sSelectedTable, sColumn))
 
@@ -729,11 +729,11 @@ Public Class frmMain
 
                         Next
 
-                        Dim sAutoCalculatedColumns() As String = GetAutoCalculatedColumns(sSelectedDatabase, sSelectedTable, sTable)
+                        Dim sAutoCalculatedColumns() As String = GetAutoCalculatedColumns(sSelectedDatabase, sSelectedTable, sColumns)
                         With sqlWriter
 
                             .Table = sSelectedTable
-                            .Columns = sTable
+                            .Columns = sColumns
                             .ColumnDataTypes = liColumnDataTypes.ToArray
                             .HasIdentity = IsIdentityAvailable(sSelectedDatabase, sSelectedTable)
                             .PrimaryKeyColumn = sPrimarykey
@@ -809,9 +809,9 @@ Public Class frmMain
 
                         Dim sSelectedTable As String = Table
                         Dim sSelectedDatabase As String = cbDatabases.SelectedValue.ToString
-                        Dim sTable() As String = GetColumns(sSelectedDatabase, sSelectedTable)
+                        Dim sColumns() As String = GetColumns(sSelectedDatabase, sSelectedTable)
                         Dim liColumnDataTypes As New List(Of String)
-                        For Each sColumn As String In sTable
+                        For Each sColumn As String In sColumns
 
                             liColumnDataTypes.Add(GetDataType(sSelectedDatabase, sSelectedTable, sColumn))
 
@@ -825,14 +825,14 @@ Public Class frmMain
 
                         Next
 
-                        Dim sAutoCalculatedColumns() As String = GetAutoCalculatedColumns(sSelectedDatabase, sSelectedTable, sTable)
+                        Dim sAutoCalculatedColumns() As String = GetAutoCalculatedColumns(sSelectedDatabase, sSelectedTable, sColumns)
 
                         ' The business object is written when the procedures tab is active; any
                         ' other tab writes the data layer.
                         If tcCodes.SelectedTab Is tpStandardProcedures Then
-                            swWriter.Write(VBWriter.WriteVB(sSelectedTable, sTable, liColumnDataTypes.ToArray))
+                            swWriter.Write(VBWriter.WriteVB(sSelectedTable, sColumns, liColumnDataTypes.ToArray))
                         Else
-                            swWriter.Write(VBWriter.WriteDataLayer(sSelectedDatabase, sSelectedTable, sPrimaryKey, liPrimaryKeyDataType.ToArray, sTable, liColumnDataTypes.ToArray, sAutoCalculatedColumns))
+                            swWriter.Write(VBWriter.WriteDataLayer(sSelectedDatabase, sSelectedTable, sPrimaryKey, liPrimaryKeyDataType.ToArray, sColumns, liColumnDataTypes.ToArray, sAutoCalculatedColumns))
                         End If
                         swWriter.Close()
 
@@ -865,7 +865,7 @@ Public Class frmMain
 
             End With
 
-            Dim sTable() As String
+            Dim sColumns() As String
             Dim sColumn As String
             Dim liColumnDataTypes As List(Of String)
             Dim sPrimarykey() As String
@@ -873,18 +873,18 @@ Public Class frmMain
 
             For Each sSelectedTable As String In clbTables.CheckedItems
 
-                sTable = GetColumns(sDatabase, sSelectedTable)
+                sColumns = GetColumns(sDatabase, sSelectedTable)
 
                 ' Datatype for each column
                 liColumnDataTypes = New List(Of String)
 
-                For Each sColumn In sTable
+                For Each sColumn In sColumns
 
                     liColumnDataTypes.Add(GetDataType(sDatabase, sSelectedTable, sColumn))
 
                 Next
 
-                Dim sAutoCalculatedColumns() As String = GetAutoCalculatedColumns(sDatabase, sSelectedTable, sTable)
+                Dim sAutoCalculatedColumns() As String = GetAutoCalculatedColumns(sDatabase, sSelectedTable, sColumns)
 
                 sPrimarykey = GetIdentity(sDatabase, sSelectedTable)
                 liPrimaryKeyDataTypes = New List(Of String)
@@ -898,7 +898,7 @@ Public Class frmMain
                 With sqlWriter
 
                     .Table = sSelectedTable
-                    .Columns = sTable
+                    .Columns = sColumns
                     .ColumnDataTypes = liColumnDataTypes.ToArray
                     .HasIdentity = IsIdentityAvailable(sDatabase, sSelectedTable)
                     .PrimaryKeyColumn = sPrimarykey
