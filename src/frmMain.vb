@@ -1066,9 +1066,9 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Despite its name, this handler runs on the Selected event, when the user switches tabs.
+    ''' Runs when the user switches tabs.
     ''' </summary>
-    Private Sub tcCodes_TabIndexChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TabControlEventArgs) Handles tcCodes.Selected
+    Private Sub tcCodes_Selected(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TabControlEventArgs) Handles tcCodes.Selected
 
         Call GenerateSQL()
         Call ValidateButtonStates()
