@@ -800,14 +800,13 @@ Public Class frmMain
                 If .ShowDialog(Me) = DialogResult.OK Then
 
                     Dim swWriter As StreamWriter
-                    For Each Table As String In clbTables.CheckedItems
+                    For Each sSelectedTable As String In clbTables.CheckedItems
 
                         ' In VB mode each checked table gets its own file, named after the table,
                         ' in the chosen folder. The active tab decides whether the business object
                         ' or the data layer is written.
-                        swWriter = New StreamWriter(.SelectedPath & "\" & Table & ".vb")
+                        swWriter = New StreamWriter(.SelectedPath & "\" & sSelectedTable & ".vb")
 
-                        Dim sSelectedTable As String = Table
                         Dim sSelectedDatabase As String = cbDatabases.SelectedValue.ToString
                         Dim sColumns() As String = GetColumns(sSelectedDatabase, sSelectedTable)
                         Dim liColumnDataTypes As New List(Of String)
@@ -817,11 +816,11 @@ Public Class frmMain
 
                         Next
 
-                        Dim sPrimaryKey() As String = GetIdentity(sSelectedDatabase, Table)
+                        Dim sPrimaryKey() As String = GetIdentity(sSelectedDatabase, sSelectedTable)
                         Dim liPrimaryKeyDataType As New List(Of String)
                         For Each sKeyColumn As String In sPrimaryKey
 
-                            liPrimaryKeyDataType.Add(GetDataType(sSelectedDatabase, Table, sKeyColumn))
+                            liPrimaryKeyDataType.Add(GetDataType(sSelectedDatabase, sSelectedTable, sKeyColumn))
 
                         Next
 
