@@ -38,9 +38,9 @@ Public Class Rows
 End Class
 
 ' An expression of a SELECT: C column, L literal, V @parameter, F function call.
-Public Class Ex
+Public Class Expression
     Public Kind As Char, Name As String, Value As Object
-    Public Args As New List(Of Ex)
+    Public Args As New List(Of Expression)
 End Class
 
 Public Class Session
@@ -273,7 +273,7 @@ Public Class Session
 
     ' SELECT expr [AS name], ... [FROM source] [WHERE expr = expr [AND ...]]
     Private Sub SelectStmt()
-        Dim items As New List(Of Ex), names As New List(Of String)
+        Dim items As New List(Of Expression), names As New List(Of String)
         Do
             Dim e = Primary()
             Dim title = If(e.Kind = "C"c, e.Name, "")
@@ -284,7 +284,7 @@ Public Class Session
         Loop
         Dim src As Rows = Nothing
         If Tk(P).Word("FROM") Then P += 1 : src = Source(String.Join(".", Parts()))
-        Dim conds As New List(Of Ex())
+        Dim conds As New List(Of Expression())
         If Tk(P).Word("WHERE") Then
             P += 1
             Do
@@ -307,17 +307,17 @@ Public Class Session
         Output.Result(r.Names, r.IsInt, r.Data, DoneToken)
     End Sub
 
-    Private Function Primary() As Ex
+    Private Function Primary() As Expression
         Dim t = Tk(P)
         Select Case t.Kind
-            Case "V"c : P += 1 : Return New Ex With {.Kind = "V"c, .Name = t.Text}
-            Case "S"c : P += 1 : Return New Ex With {.Kind = "L"c, .Value = t.Text}
-            Case "N"c : P += 1 : Return New Ex With {.Kind = "L"c, .Value = CInt(t.Text)}
+            Case "V"c : P += 1 : Return New Expression With {.Kind = "V"c, .Name = t.Text}
+            Case "S"c : P += 1 : Return New Expression With {.Kind = "L"c, .Value = t.Text}
+            Case "N"c : P += 1 : Return New Expression With {.Kind = "L"c, .Value = CInt(t.Text)}
             Case "W"c, "Q"c
-                If t.Word("NULL") Then P += 1 : Return New Ex With {.Kind = "L"c}
-                If t.Kind = "Q"c OrElse Not Tk(P + 1).Is("(") Then Return New Ex With {.Kind = "C"c, .Name = Name()}
+                If t.Word("NULL") Then P += 1 : Return New Expression With {.Kind = "L"c}
+                If t.Kind = "Q"c OrElse Not Tk(P + 1).Is("(") Then Return New Expression With {.Kind = "C"c, .Name = Name()}
                 P += 2
-                Dim f As New Ex With {.Kind = "F"c, .Name = t.Text.ToUpperInvariant()}
+                Dim f As New Expression With {.Kind = "F"c, .Name = t.Text.ToUpperInvariant()}
                 Do Until Tk(P).Is(")")
                     f.Args.Add(Primary())
                     If Tk(P).Is(",") Then
@@ -366,7 +366,7 @@ Public Class Session
     End Function
 
     ' Checks an expression and tells whether it gives an int (else nvarchar).
-    Private Function IsIntExpr(e As Ex, src As Rows) As Boolean
+    Private Function IsIntExpr(e As Expression, src As Rows) As Boolean
         Select Case e.Kind
             Case "C"c : Return src.IsInt(Column(e.Name, src))
             Case "F"c
@@ -380,7 +380,7 @@ Public Class Session
         Return v Is Nothing OrElse TypeOf v Is Integer
     End Function
 
-    Private Function Eval(e As Ex, src As Rows, row As Object()) As Object
+    Private Function Eval(e As Expression, src As Rows, row As Object()) As Object
         Select Case e.Kind
             Case "L"c : Return e.Value
             Case "C"c : Return row(Column(e.Name, src))
