@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Answers the modal dialog that a job opens, from a Windows Forms timer running in its loop.
+''' Answers the modal dialog that the program opens, from a Windows Forms timer running in its loop.
 ''' </summary>
 Friend Module Dialogs
 

@@ -5,8 +5,8 @@ Imports SQLgenerator
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' One test a job (../shared/JOBS.md), through frmMain shown as the program shows its main form,
-''' against the SQL Server stand-in; then the error paths and rules that the jobs rest on.
+''' The program's tasks, each through frmMain shown as the program shows its main form,
+''' against the SQL Server stand-in; then the error paths and rules that they rest on.
 ''' </summary>
 Public Class FormJobTests
     Implements IDisposable

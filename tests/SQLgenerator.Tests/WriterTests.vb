@@ -1,7 +1,7 @@
 Imports SQLgenerator
 
 ''' <summary>
-''' The rules of SqlWriter and VBWriter that the jobs rest on: identity key, computed and timestamp
+''' The rules of SqlWriter and VBWriter that the program rests on: identity key, computed and timestamp
 ''' columns, nvarchar(MAX), a column name with a space, a table without a key and one whose key is
 ''' not an identity.
 ''' </summary>
